@@ -8,6 +8,7 @@ Module Module1
     Dim str1, str2a, str2b, str2c, str2d, str2e, str3 As String
     Dim numParenthesis, numParenthesis2, num34 As Integer
     Dim strVB As String
+    Dim EndOfLine As String
 
     ''' <summary>
     ''' Holds up to 11 call arguments for one line. numParams is reset to -1 for each line, and more
@@ -15,6 +16,18 @@ Module Module1
     ''' </summary>
     Dim params(10) As String
     Dim numParams As Integer = -1
+
+    ''' <summary>
+    ''' Writes the translation of the Python file named by the first argument to standard output.
+    ''' </summary>
+    Function Main(ByVal args() As String) As Integer
+        If args.Length = 0 Then
+            Console.WriteLine("Usage: PY2VB file.py")
+            Return 1
+        End If
+        Console.WriteLine(PythonRead(args(0)))
+        Return 0
+    End Function
 
     ''' <summary>
     ''' Translates the Python file at InputFile into a single VB source string. Each input line

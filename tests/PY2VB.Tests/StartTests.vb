@@ -1,0 +1,40 @@
+Public Class StartTests
+
+    <Fact>
+    Sub MainWritesTheTranslationOfTheFileAndUsageWithoutOne()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() + ".py")
+        IO.File.WriteAllText(file, "x = 5" + vbLf + "print(x)" + vbLf)
+        Dim saved As IO.TextWriter = Console.Out
+        Dim output As New IO.StringWriter()
+        Console.SetOut(output)
+        Try
+            Assert.Equal(0, PY2VB.Module1.Main({file}))
+            Assert.Contains("Private x As Integer", output.ToString())
+            Assert.Contains("Console.WriteLine(x)", output.ToString())
+
+            output.GetStringBuilder().Clear()
+            Assert.Equal(1, PY2VB.Module1.Main({}))
+            Assert.Equal("Usage: PY2VB file.py", output.ToString().Trim())
+        Finally
+            Console.SetOut(saved)
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub PythonReadDeclaresMembersAndTranslatesStatements()
+        Dim vb As String = Translate("name = 'Bob'
+x = 5
+if x > 3:
+    print(name)
+")
+        Assert.StartsWith("Private name As String
+Private x As Integer
+", vb)
+        Assert.Contains("If x > 3 Then
+    Console.WriteLine(name)
+End If
+", vb)
+    End Sub
+
+End Class
