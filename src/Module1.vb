@@ -122,22 +122,13 @@ Module Module1
             ' The text "vbNewLine" means that no end= argument was seen on this line.
             EchoStr = "vbNewLine"
 
-            ' elif lines and blank lines never close blocks. An elif stays inside its If, and a
-            ' blank line keeps the current nesting.
-            If LCase(Mid(Trim(str1), 1, 4)) <> "elif" And Trim(str1) <> "" Then
+            ' Blank lines never close blocks: a blank line keeps the current nesting.
+            If Trim(str1) <> "" Then
                 SubNum = 1
-                If LCase(Mid(Trim(str1), 1, 4)) = "else" Then
-                    SubNum = 0
-                    ' A dedented else first closes the inner If blocks, one per 4 columns. For
-                    ' example, an innermost block opened at column 8 and an else at column 4 give
-                    ' (8 - 4) / 4 = 1 "End If".
-                    If LineIndent < BlocksNumIndent(NumIndent) Then
-                        For count = 1 To (BlocksNumIndent(NumIndent) - LineIndent) / 4
-                            EndOfLine = EndOfLine + Space(4 * (NumIndent - 1)) + "End If" + vbNewLine
-                            NumIndent = NumIndent - 1
-                            PrevNumIndent = NumIndent
-                        Next
-                    End If
+                If LCase(Mid(Trim(str1), 1, 4)) = "else" Or LCase(Mid(Trim(str1), 1, 4)) = "elif" Then
+                    ' An else or elif closes only the blocks opened deeper than itself, each with its
+                    ' own End line, and leaves its own If open.
+                    LineIndent = LineIndent + 1
                 End If
 
                 If LCase(Mid(Trim(str1), 1, 6)) = "except" Then
@@ -182,8 +173,6 @@ Module Module1
                             If Blocks(NumIndent) = "try" Then
                                 If AddTry = False Then
                                     EndOfLine = EndOfLine + Space(4 * (NumIndent - 1)) + "End Try" + vbNewLine
-                                    NumIndent = NumIndent - 1
-                                    PrevNumIndent = NumIndent
                                 Else
                                     Exit Do
                                 End If
@@ -234,7 +223,8 @@ Module Module1
                     strVB = strVB + "'"
                     strVB = strVB + Right(str1, str1.Length - (count - 1))
                     str3 = ""
-                    ForegroundColor = Not (ForegroundColor)
+                    ' A line that also holds the closing three quotes leaves the block closed.
+                    If InStr(count + 1, str1, """""""") = 0 Then ForegroundColor = Not (ForegroundColor)
                     Exit For
 
                 End If
@@ -1119,18 +1109,19 @@ Module Module1
         End While
 
         SubNum = 0
-        ' When the last entry does not end a sub or function, the top-level statements after the
-        ' last one go into "Private Sub ProgramEnd". That sub is closed at the end of the
-        ' function.
-        If InStr(1, LCase(Lines(Lines.Length - 1)), "end sub") = 0 And InStr(1, LCase(Lines(Lines.Length - 1)), "end function") = 0 Then
-            For count = (Lines.Length - 2) To 0 Step -1
+        ' When the file does not end inside a def or class, the top-level statements after the
+        ' last sub or function go into "Private Sub ProgramEnd". That sub is closed at the end of
+        ' the function.
+        If NumIndent = 0 OrElse (Blocks(1) <> "sub" And Blocks(1) <> "class") Then
+            For count = (Lines.Length - 1) To 0 Step -1
                 If InStr(1, LCase(Lines(count)), "end sub") > 0 Or InStr(1, LCase(Lines(count)), "end function") > 0 Then
                     SubNum = 1
-                    pos1 = InStr(1, Lines(count), vbNewLine)
+                    pos1 = InStrRev(vbNewLine + Lines(count), vbNewLine + "End ")
+                    pos1 = InStr(Math.Max(pos1, 1), Lines(count), vbNewLine)
                     If pos1 > 0 Then
-                        ' When the entry holds several lines, the header is inserted after its
-                        ' first line break.
-                        Lines(count) = Mid(Lines(count), 1, pos1 + 1) + "Private Sub ProgramEnd" + vbNewLine + Mid(Lines(count), pos1 + 1, Lines(count).Length - pos1)
+                        ' The header is inserted after the last End line at column 0, the one that
+                        ' closed the outermost block, just before the statement.
+                        Lines(count) = Mid(Lines(count), 1, pos1 + 1) + "Private Sub ProgramEnd" + vbNewLine + Mid(Lines(count), pos1 + 2, Lines(count).Length - pos1)
                     Else
                         Lines(count) = Lines(count) + vbNewLine + "Private Sub ProgramEnd"
                     End If
@@ -1139,6 +1130,9 @@ Module Module1
 
             Next
         End If
+
+        ' A def still open at the end of the file that holds a return becomes a Function too.
+        If AddedSub Then Lines(ClassNum) = Replace(Lines(ClassNum), " Sub ", " Function ", 1, 1)
 
         str1 = ""
         For count = 0 To (Lines.Length - 1)
@@ -1162,6 +1156,7 @@ Module Module1
                 str1 = str1 + Space(4 * NumIndent) + "Next" + vbNewLine
             End If
             If Blocks(count) = "class" Then
+                NumIndent = NumIndent - 1
                 str1 = str1 + Space(4 * NumIndent) + "End Class" + vbNewLine
             End If
             If Blocks(count) = "sub" Then
@@ -1184,6 +1179,9 @@ Module Module1
         If SubNum = 1 Then
             str1 = str1 + vbNewLine + "End Sub"
         End If
+
+        ' A script with no def or class runs in the Main wrapper below, so its Start is dropped.
+        If AddSub = False Then str1 = Replace(str1, "Public Sub Start()" + vbNewLine, "", 1, 1)
 
         If ClassMembers <> "" Then
             ' A Main wrapper is added only when no def or class was seen. Declarations always
