@@ -269,7 +269,7 @@ Module Module1
                                 ReDim Preserve ReplaceCharLine(ReplaceCharPos)
                                 ReplaceCharLine(ReplaceCharPos) = strVB.Length + str3.Length - 1
 
-                                strVB = strVB + Mid(str3, 2, 1)
+                                strVB = strVB + "$" + Mid(str3, 2, 2)
                                 str3 = ""
                             End If
 
@@ -332,17 +332,20 @@ Module Module1
 
                                     str3 = str3 + str2b
 
+                                    ' Parentheses nested in an argument keep it whole.
+                                    If str2b = "(" Then numParenthesis = numParenthesis + 1
+
                                     If str2b = "," And numParenthesis = 1 Then
-                                        str3 = Mid(str3, 1, str3.Length - 1)
+                                        str3 = Trim(Mid(str3, 1, str3.Length - 1))
                                         pos3 = pos3 + 1
-                                        ' Each argument replaces the single character at its
-                                        ' recorded position, so the text grows by the argument
-                                        ' length plus 11: the 12 characters of ".ToString + "
-                                        ' minus the one replaced. Later positions shift by that
-                                        ' amount in the loop below.
-                                        strVB = Mid(strVB, 1, ReplaceCharLine(pos3) - 1) + str3 + ".ToString + " + Mid(strVB, ReplaceCharLine(pos3) + 1, strVB.Length - ReplaceCharLine(pos3))
+                                        ' Each argument is inserted at its recorded position as
+                                        ' " + arg.ToString + ", closing the literal before it and
+                                        ' opening one after it, so the text grows by the argument
+                                        ' length plus 17. Later positions shift by that amount in
+                                        ' the loop below.
+                                        strVB = Mid(strVB, 1, ReplaceCharLine(pos3) - 1) + """ + " + str3 + ".ToString + """ + Mid(strVB, ReplaceCharLine(pos3), strVB.Length - ReplaceCharLine(pos3) + 1)
                                         For count4 = pos3 + 1 To ReplaceCharLine.Length - 1
-                                            ReplaceCharLine(count4) = ReplaceCharLine(count4) + str3.Length + 11
+                                            ReplaceCharLine(count4) = ReplaceCharLine(count4) + str3.Length + 17
                                         Next
                                         str3 = ""
                                     End If
@@ -351,13 +354,14 @@ Module Module1
                                         numParenthesis = numParenthesis - 1
 
                                         If numParenthesis = 0 Then
-                                            str3 = Mid(str3, 1, str3.Length - 1)
+                                            str3 = Trim(Mid(str3, 1, str3.Length - 1))
                                             pos3 = pos3 + 1
-                                            strVB = Mid(strVB, 1, ReplaceCharLine(pos3) - 1) + str3 + ".ToString + " + Trim(Mid(strVB, ReplaceCharLine(pos3) + 1, strVB.Length - ReplaceCharLine(pos3))) + ")"
+                                            strVB = Mid(strVB, 1, ReplaceCharLine(pos3) - 1) + """ + " + str3 + ".ToString + """ + RTrim(Mid(strVB, ReplaceCharLine(pos3), strVB.Length - ReplaceCharLine(pos3) + 1))
                                             str3 = ""
                                             PrintStr = False
-                                            count2 = str1.Length
-                                            count = count2
+                                            ' The scan goes on after the % arguments, where end= and
+                                            ' print's own closing parenthesis follow.
+                                            count2 = count3
                                             Exit For
                                         End If
                                     End If
@@ -1209,6 +1213,7 @@ Module Module1
     Private Sub RandInt(ByRef pos11 As Integer)
         ' Clearing str3 drops any prefix such as a module name written before randint(.
         str3 = ""
+        Dim OuterParenthesis As Integer = numParenthesis
         numParenthesis = 1
         For count2 = (pos11 + 1) To str1.Length
             str2a = Mid(str1, count2, 1)
@@ -1244,6 +1249,8 @@ Module Module1
 
             strVB = strVB + (pos2 - pos1 + 1).ToString + ") + " + pos1.ToString
         End If
+        ' The caller's count, such as print's open parenthesis, is kept.
+        numParenthesis = OuterParenthesis
     End Sub
 
 End Module
