@@ -488,13 +488,15 @@ Module Module1
                         strVB = strVB + str3
                         str3 = ""
                         strVB = strVB + "= "
+                        ' A numeric end bound is folded, and any other is written less one.
+                        params(numParams) = IIf(IsNumeric(params(numParams)), (Val(params(numParams)) - 1).ToString, Trim(params(numParams)) + " - 1")
                         If numParams = 0 Then
-                            ' range(5) gives "= 0 To 4", and range(2, 10) gives "= 2 To 9". The
-                            ' end bound must convert with CDbl. Only the one- and two-argument
-                            ' forms produce bounds.
-                            strVB = strVB + "0 To " + Val(CDbl(params(numParams)) - 1).ToString
+                            ' range(5) gives "= 0 To 4", range(2, 10) gives "= 2 To 9" and range(n)
+                            ' gives "= 0 To n - 1". Only the one- and two-argument forms produce
+                            ' bounds.
+                            strVB = strVB + "0 To " + params(numParams)
                         ElseIf numParams = 1 Then
-                            strVB = strVB + params(0) + " To " + Val(CDbl(params(numParams)) - 1).ToString
+                            strVB = strVB + params(0) + " To " + params(numParams)
                         End If
                     End If
                     Continue For
@@ -587,7 +589,7 @@ Module Module1
 
                     ' "for x in items:" becomes "For Each x in items". A range loop is completed
                     ' by the "in range(" branch instead.
-                    If InStr(count, str1, " in ") > 0 Then
+                    If InStr(count, str1, " in ") > 0 And InStr(count, str1, " in range(") = 0 Then
                         strVB = strVB + "Each "
                     End If
 
@@ -812,7 +814,7 @@ Module Module1
                     Mid(str3, str3.Length - 1, 1) = ")"
 
                 ElseIf Right(str3, 2) = "[]" Then
-                    str3 = "Nothing"
+                    str3 = "New List(Of Object)"
 
                 ElseIf str3 = "[" Then
                     ' "x = x + [item]" becomes "x.Add(item)" plus the rest of the line, with #
@@ -825,7 +827,7 @@ Module Module1
                                 str2a = Trim(Mid(str1, count2 + 1, (count - 3) - (count2 + 1)))
                                 str2b = Trim(Mid(str1, 1, count2 - 1))
                                 If str2a = str2b Then
-                                    For count3 = (count + 3) To str1.Length
+                                    For count3 = (count + 1) To str1.Length
                                         If Mid(str1, count3, 1) = "]" Then
 
                                             str2c = Trim(Mid(str1, count + 1, (count3 - 1) - count))
@@ -903,14 +905,6 @@ Module Module1
                                 pos1 = InStr(pos4, str2e, ",")
                                 If pos1 > 0 Then
 
-                                    ' FileHeader becomes 1 only when the right-hand side contains
-                                    ' a comma. A plain "x = 5" keeps FileHeader 0 and is copied
-                                    ' token by token.
-                                    If FileHeader = 0 Then
-                                        strVB = ""
-                                    End If
-                                    FileHeader = 1
-
                                     Addit = 0
                                     numParenthesis = 0
                                     numParenthesis2 = 0
@@ -921,15 +915,25 @@ Module Module1
 
                                         If Mid(str2e, count3, 1) = "(" Then numParenthesis = numParenthesis + 1
                                         If Mid(str2e, count3, 1) = ")" Then numParenthesis = numParenthesis - 1
+                                        If Mid(str2e, count3, 1) = "'" Or Mid(str2e, count3, 1) = """" Then Addit = Addit + 1
                                     Next
 
-                                    ' A comma splits the right-hand side only when the net count
-                                    ' of ( and [ before it is even. In "f(a, b), 3" the first
-                                    ' comma (net 1) is skipped and the second (net 0) splits.
-                                    If numParenthesis2 / 2 = Int(numParenthesis2 / 2) And numParenthesis / 2 = Int(numParenthesis / 2) Then
+                                    ' A comma splits the right-hand side only when every ( and [
+                                    ' before it is closed and it is outside a quoted string. In
+                                    ' "f(a, b), 3" the first comma (net 1) is skipped and the second
+                                    ' (net 0) splits.
+                                    If numParenthesis2 = 0 And numParenthesis = 0 And Addit / 2 = Int(Addit / 2) Then
+
+                                        ' FileHeader becomes 1 only when a comma splits the
+                                        ' right-hand side. A plain "x = 5" keeps FileHeader 0 and is
+                                        ' copied token by token.
+                                        If FileHeader = 0 Then
+                                            strVB = ""
+                                        End If
+                                        FileHeader = 1
 
                                         str2b = Mid(str2e, 1, pos1 - 1)
-                                        str2e = Mid(str2e, pos1 + 1, str2e.Length - pos1)
+                                        str2e = Trim(Mid(str2e, pos1 + 1, str2e.Length - pos1))
                                         Exit Do
                                     End If
                                     pos4 = pos1 + 1
@@ -1009,6 +1013,12 @@ Module Module1
 
                                     Else
                                         VarType = "Object"
+                                    End If
+
+                                    ' A multiple assignment completes each name's declaration here.
+                                    If AddVBVar And FileHeader = 1 Then
+                                        ClassMembers = ClassMembers + VarType + vbNewLine
+                                        AddVBVar = False
                                     End If
 
 
