@@ -40,7 +40,7 @@ Module Module1
         Dim SubChar As String
         Dim TmpStr As String
 
-        Dim Lines() As String = Nothing
+        Dim Lines() As String = {}
         Dim NumLines As Integer = -1
 
         Dim ClassMembers As String = Nothing
@@ -96,7 +96,7 @@ Module Module1
         AddedSub = False
         While FileReader.EndOfStream = False
 
-            str1 = FileReader.ReadLine
+            str1 = RTrim(FileReader.ReadLine)
 
 
             PrevNumIndent = NumIndent
@@ -113,8 +113,8 @@ Module Module1
             AddTry = False
             num34 = 0
             ifpos = 0
-            ' This is the number of spaces Trim removes. For a line without trailing spaces it is
-            ' the indentation width.
+            ' This is the number of spaces Trim removes. Trailing spaces were removed on reading,
+            ' so it is the indentation width.
             LineIndent = str1.Length - Trim(str1).Length
             EndOfLine = ""
             numParams = -1
@@ -554,8 +554,8 @@ Module Module1
                 ElseIf LCase(str3) = "in " And Not ForegroundColor And Not ForLoop Then
 
                     ' For example, "if x in y:" becomes "if y.Contains(x) Then". ifpos is the
-                    ' position of the space after "if", and exactly one space is assumed before
-                    ' "in".
+                    ' position of the space after "if", "elif" or "while", and exactly one space is
+                    ' assumed before "in". Only if and elif lines get " Then".
                     str2a = Mid(str1, ifpos + 1, count - 1 - (ifpos + 3))
 
                     str2b = Mid(str1, count + 1, str1.Length - count)
@@ -563,7 +563,7 @@ Module Module1
                         str2b = Mid(str2b, 1, str2b.Length - 1)
                     End If
 
-                    strVB = Mid(str1, 1, ifpos) + str2b + ".Contains(" + str2a + ") Then"
+                    strVB = Replace(Mid(str1, 1, ifpos), "elif", "ElseIf") + str2b + ".Contains(" + str2a + ")" + IIf(AddFor, " Then", "")
                     str3 = ""
                     count = str1.Length
 
@@ -573,7 +573,7 @@ Module Module1
                 ElseIf LCase(str3) = "system(""clear"")" Then
                     str3 = "Console.Clear"
 
-                ElseIf LCase(str3) = "for " Then 'For
+                ElseIf LCase(str3) = "for " And Not ForegroundColor Then 'For
                     Mid(str3, 1, 1) = "F"
                     strVB = strVB + str3
                     str3 = ""
@@ -607,15 +607,17 @@ Module Module1
                     str3 = "ElseIf"
                     strVB = strVB + str3
                     str3 = ""
+                    ifpos = count + 1
                     AddElse2 = True
                     PrevNumIndent = PrevNumIndent - 1
                     AddFor = True
                     AddIf = False
 
-                ElseIf LCase(str3) = "while " Then 'While
+                ElseIf LCase(str3) = "while " And Not ForegroundColor Then 'While
                     Mid(str3, 1, 1) = "W"
                     strVB = strVB + str3
                     str3 = ""
+                    ifpos = count
                     AddIf = False
                     NumIndent = NumIndent + 1
 
@@ -626,7 +628,7 @@ Module Module1
 
                     BlocksNumIndent(NumIndent) = str1.Length - Trim(str1).Length
 
-                ElseIf LCase(str3) = "try" And num34 / 2 = Int(num34 / 3) Then 'Try
+                ElseIf LCase(str3) = "try" And num34 / 2 = Int(num34 / 3) And Not ForegroundColor Then 'Try
                     Mid(str3, 1, 1) = "T"
                     strVB = strVB + str3
                     str3 = ""
@@ -761,7 +763,7 @@ Module Module1
                     str3 = ""
                     AddedSub = True
 
-                ElseIf str3 = "def " Then
+                ElseIf str3 = "def " And Not ForegroundColor Then
                     str3 = ""
                     If AddClass Then
                         ' Closes the "Public Sub Start()" that was opened for top-level statements
@@ -783,7 +785,7 @@ Module Module1
                     ' This is the index the def line will occupy in Lines. It is used to rewrite
                     ' Sub to Function if a return follows.
                     ClassNum = NumLines + 1
-                ElseIf str3 = "class " Then
+                ElseIf str3 = "class " And Not ForegroundColor Then
                     str3 = ""
                     If AddClass Then
                         strVB = "End Sub" + vbNewLine + strVB
@@ -1121,6 +1123,7 @@ Module Module1
             If AddElse2 Then PrevNumIndent = PrevNumIndent + 1
 
         End While
+        FileReader.Close()
 
         SubNum = 0
         ' When the file does not end inside a def or class, the top-level statements after the
@@ -1225,6 +1228,7 @@ Module Module1
         str3 = ""
         Dim OuterParenthesis As Integer = numParenthesis
         numParenthesis = 1
+        numParams = -1
         For count2 = (pos11 + 1) To str1.Length
             str2a = Mid(str1, count2, 1)
             str3 = str3 + str2a

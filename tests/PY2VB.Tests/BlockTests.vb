@@ -75,6 +75,8 @@ Console.WriteLine(x)
 End Sub", Translate("x = 1
 print(x)
 "))
+        Assert.Equal("Public Sub Main
+End Sub", Translate(""))
     End Sub
 
     <Fact>
@@ -145,6 +147,18 @@ End Function", Translate("def add(a, b):
     print(a)
     """"""
     return a
+"))
+        Assert.Equal("Private Sub f(a)
+    '""
+    '    for each item, while the class is set, try it
+    '""
+    Console.WriteLine(a)
+End Sub
+", Translate("def f(a):
+    """"""
+    for each item, while the class is set, try it
+    """"""
+    print(a)
 "))
     End Sub
 

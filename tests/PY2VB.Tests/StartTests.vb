@@ -35,6 +35,31 @@ Private x As Integer
     Console.WriteLine(name)
 End If
 ", vb)
+        ' Trailing spaces do not count as indentation.
+        Assert.Contains("If x > 0 Then
+    If x > 2 Then
+        Console.WriteLine(1)
+    End If
+    Console.WriteLine(2)
+End If
+Console.WriteLine(3)", Translate("if x > 0:~
+    if x > 2:
+        print(1)
+    print(2)~
+print(3)
+".Replace("~", "   ")))
+        Assert.Contains("ElseIf items.Contains(x) Then
+    Console.WriteLine(2)
+End If
+while items.Contains(x)
+    x = x + 1
+End While", Translate("if x == 5:
+    print(1)
+elif x in items:
+    print(2)
+while x in items:
+    x = x + 1
+"))
     End Sub
 
 End Class
