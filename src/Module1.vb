@@ -6,7 +6,7 @@ Module Module1
     ''' </summary>
     Dim pos1, pos2, pos3, pos4 As Integer
     Dim str1, str2a, str2b, str2c, str2d, str2e, str3 As String
-    Dim numParenthesis, numParenthesis2, num34 As Integer
+    Dim numParenthesis, numBrackets, numQuotes As Integer
     Dim strVB As String
     Dim EndOfLine As String
 
@@ -48,9 +48,9 @@ Module Module1
         Dim AddVBVar As Boolean = False
         Dim VarType As String = Nothing
 
-        Dim AddIf As Boolean = True
+        Dim CanAssign As Boolean = True
         Dim AddElse2 As Boolean = True
-        Dim AddFor As Boolean = True
+        Dim AddThen As Boolean = True
 
         Dim ifpos As Integer = 0
         Dim ForLoop As Boolean = True
@@ -73,18 +73,18 @@ Module Module1
         Dim ReplaceCharLine() As String = Nothing
         Dim ReplaceCharPos As Integer = -1
         Dim AddSub As Boolean = False
-        Dim AddClass As Boolean = False
+        Dim StartOpen As Boolean = False
 
         Dim FileReader As System.IO.StreamReader
         FileReader = FileIO.FileSystem.OpenTextFileReader(InputFile)
 
-        Dim ClassNum As Integer
+        Dim DefLine As Integer
         Dim SubNum As Integer = 0
 
-        Dim Addit As Integer = 0
+        Dim QuotesBefore As Integer = 0
 
         Dim AddTry As Boolean = False
-        Dim ForegroundColor As Boolean = False
+        Dim InTripleQuotes As Boolean = False
         Dim MultilineComment As Boolean = False
         Dim EchoStr As String = ""
 
@@ -104,14 +104,14 @@ Module Module1
             str3 = ""
             AddVBVar = False
             VarType = ""
-            AddIf = True
-            AddFor = False
+            CanAssign = True
+            AddThen = False
             AddElse2 = False
             ForLoop = False
             PrintStr = False
             ReplaceCharPos = -1
             AddTry = False
-            num34 = 0
+            numQuotes = 0
             ifpos = 0
             ' This is the number of spaces Trim removes. Trailing spaces were removed on reading,
             ' so it is the indentation width.
@@ -159,12 +159,12 @@ Module Module1
                                     AddedSub = False
 
                                     'CHANGE SUB TO FUNCTION
-                                    pos1 = InStr(1, Lines(ClassNum), " Sub ")
+                                    pos1 = InStr(1, Lines(DefLine), " Sub ")
                                     ' A "return" inside the block turns the sub into a function.
-                                    ' The stored def line at ClassNum has its " Sub " (5
+                                    ' The stored def line at DefLine has its " Sub " (5
                                     ' characters) replaced by " Function ".
                                     If pos1 > 0 Then
-                                        Lines(ClassNum) = Mid(Lines(ClassNum), 1, pos1 - 1) + " Function " + Mid(Lines(ClassNum), pos1 + 5, Lines(ClassNum).Length - (pos1 + 4))
+                                        Lines(DefLine) = Mid(Lines(DefLine), 1, pos1 - 1) + " Function " + Mid(Lines(DefLine), pos1 + 5, Lines(DefLine).Length - (pos1 + 4))
                                     End If
 
                                 End If
@@ -189,12 +189,12 @@ Module Module1
 
             ' Remembers whether the line started inside a triple-quoted block. Only such lines are
             ' commented out as a whole below.
-            MultilineComment = ForegroundColor
+            MultilineComment = InTripleQuotes
 
             For count = 1 To str1.Length
                 CurChar = Mid(str1, count, 1)
 
-                Dim FileHeader As Integer = 0
+                Dim MultipleAssignment As Integer = 0
 
                 ' A line whose first non-space character is [ or ] is emitted as a comment.
                 If count = 1 Then
@@ -224,7 +224,7 @@ Module Module1
                     strVB = strVB + Right(str1, str1.Length - (count - 1))
                     str3 = ""
                     ' A line that also holds the closing three quotes leaves the block closed.
-                    If InStr(count + 1, str1, """""""") = 0 Then ForegroundColor = Not (ForegroundColor)
+                    If InStr(count + 1, str1, """""""") = 0 Then InTripleQuotes = Not InTripleQuotes
                     Exit For
 
                 End If
@@ -534,12 +534,12 @@ Module Module1
                 End If
 
 
-                If LCase(str3) = "if " And Not ForegroundColor Then 'If
+                If LCase(str3) = "if " And Not InTripleQuotes Then 'If
                     Mid(str3, 1, 1) = "I"
                     strVB = strVB + str3
                     str3 = ""
-                    AddIf = False
-                    AddFor = True
+                    CanAssign = False
+                    AddThen = True
                     NumIndent = NumIndent + 1
 
                     ReDim Preserve Blocks(NumIndent)
@@ -551,7 +551,7 @@ Module Module1
 
                     ifpos = count
 
-                ElseIf LCase(str3) = "in " And Not ForegroundColor And Not ForLoop Then
+                ElseIf LCase(str3) = "in " And Not InTripleQuotes And Not ForLoop Then
 
                     ' For example, "if x in y:" becomes "if y.Contains(x) Then". ifpos is the
                     ' position of the space after "if", "elif" or "while", and exactly one space is
@@ -563,7 +563,7 @@ Module Module1
                         str2b = Mid(str2b, 1, str2b.Length - 1)
                     End If
 
-                    strVB = Replace(Mid(str1, 1, ifpos), "elif", "ElseIf") + str2b + ".Contains(" + str2a + ")" + IIf(AddFor, " Then", "")
+                    strVB = Replace(Mid(str1, 1, ifpos), "elif", "ElseIf") + str2b + ".Contains(" + str2a + ")" + IIf(AddThen, " Then", "")
                     str3 = ""
                     count = str1.Length
 
@@ -573,7 +573,7 @@ Module Module1
                 ElseIf LCase(str3) = "system(""clear"")" Then
                     str3 = "Console.Clear"
 
-                ElseIf LCase(str3) = "for " And Not ForegroundColor Then 'For
+                ElseIf LCase(str3) = "for " And Not InTripleQuotes Then 'For
                     Mid(str3, 1, 1) = "F"
                     strVB = strVB + str3
                     str3 = ""
@@ -601,7 +601,7 @@ Module Module1
                     ' The else, elif or Catch line is printed one level out, at the level of its
                     ' opening statement.
                     PrevNumIndent = PrevNumIndent - 1
-                    AddIf = False
+                    CanAssign = False
 
                 ElseIf LCase(str3) = "elif" Then 'Else
                     str3 = "ElseIf"
@@ -610,15 +610,15 @@ Module Module1
                     ifpos = count + 1
                     AddElse2 = True
                     PrevNumIndent = PrevNumIndent - 1
-                    AddFor = True
-                    AddIf = False
+                    AddThen = True
+                    CanAssign = False
 
-                ElseIf LCase(str3) = "while " And Not ForegroundColor Then 'While
+                ElseIf LCase(str3) = "while " And Not InTripleQuotes Then 'While
                     Mid(str3, 1, 1) = "W"
                     strVB = strVB + str3
                     str3 = ""
                     ifpos = count
-                    AddIf = False
+                    CanAssign = False
                     NumIndent = NumIndent + 1
 
                     ReDim Preserve Blocks(NumIndent)
@@ -628,11 +628,11 @@ Module Module1
 
                     BlocksNumIndent(NumIndent) = str1.Length - Trim(str1).Length
 
-                ElseIf LCase(str3) = "try" And num34 / 2 = Int(num34 / 3) And Not ForegroundColor Then 'Try
+                ElseIf LCase(str3) = "try" And numQuotes / 2 = Int(numQuotes / 3) And Not InTripleQuotes Then 'Try
                     Mid(str3, 1, 1) = "T"
                     strVB = strVB + str3
                     str3 = ""
-                    AddIf = False
+                    CanAssign = False
                     NumIndent = NumIndent + 1
 
                     ReDim Preserve Blocks(NumIndent)
@@ -649,7 +649,7 @@ Module Module1
                     AddElse2 = True
 
                     PrevNumIndent = PrevNumIndent - 1
-                    AddIf = False
+                    CanAssign = False
                 ElseIf LCase(str3) = "not" Then 'Not
                     Mid(str3, 1, 1) = "N"
                     strVB = strVB + str3
@@ -763,13 +763,13 @@ Module Module1
                     str3 = ""
                     AddedSub = True
 
-                ElseIf str3 = "def " And Not ForegroundColor Then
+                ElseIf str3 = "def " And Not InTripleQuotes Then
                     str3 = ""
-                    If AddClass Then
+                    If StartOpen Then
                         ' Closes the "Public Sub Start()" that was opened for top-level statements
                         ' before this definition.
                         strVB = "End Sub" + vbNewLine + strVB
-                        AddClass = False
+                        StartOpen = False
                     End If
 
                     strVB = strVB + "Private Sub "
@@ -784,12 +784,12 @@ Module Module1
                     AddSub = True
                     ' This is the index the def line will occupy in Lines. It is used to rewrite
                     ' Sub to Function if a return follows.
-                    ClassNum = NumLines + 1
-                ElseIf str3 = "class " And Not ForegroundColor Then
+                    DefLine = NumLines + 1
+                ElseIf str3 = "class " And Not InTripleQuotes Then
                     str3 = ""
-                    If AddClass Then
+                    If StartOpen Then
                         strVB = "End Sub" + vbNewLine + strVB
-                        AddClass = False
+                        StartOpen = False
                     End If
 
                     strVB = strVB + "Class "
@@ -878,7 +878,7 @@ Module Module1
                         str3 = ""
                     End If
 
-                ElseIf CurChar = "=" And AddIf And Not ForegroundColor Then
+                ElseIf CurChar = "=" And CanAssign And Not InTripleQuotes Then
 
                     str2d = Trim(Mid(str1, 1, count - 1))
 
@@ -886,7 +886,7 @@ Module Module1
                     str2a = ""
 
                     SubNum = 0
-                    FileHeader = 0
+                    MultipleAssignment = 0
                     ' Each comma-separated target on the left is paired with the next piece of the
                     ' right-hand side. For example, "a, b = 1, 2" becomes "a = 1" and "b = 2" on
                     ' separate lines.
@@ -907,32 +907,32 @@ Module Module1
                                 pos1 = InStr(pos4, str2e, ",")
                                 If pos1 > 0 Then
 
-                                    Addit = 0
+                                    QuotesBefore = 0
                                     numParenthesis = 0
-                                    numParenthesis2 = 0
+                                    numBrackets = 0
 
                                     For count3 = pos1 To 1 Step -1
-                                        If Mid(str2e, count3, 1) = "[" Then numParenthesis2 = numParenthesis2 + 1
-                                        If Mid(str2e, count3, 1) = "]" Then numParenthesis2 = numParenthesis2 - 1
+                                        If Mid(str2e, count3, 1) = "[" Then numBrackets = numBrackets + 1
+                                        If Mid(str2e, count3, 1) = "]" Then numBrackets = numBrackets - 1
 
                                         If Mid(str2e, count3, 1) = "(" Then numParenthesis = numParenthesis + 1
                                         If Mid(str2e, count3, 1) = ")" Then numParenthesis = numParenthesis - 1
-                                        If Mid(str2e, count3, 1) = "'" Or Mid(str2e, count3, 1) = """" Then Addit = Addit + 1
+                                        If Mid(str2e, count3, 1) = "'" Or Mid(str2e, count3, 1) = """" Then QuotesBefore = QuotesBefore + 1
                                     Next
 
                                     ' A comma splits the right-hand side only when every ( and [
                                     ' before it is closed and it is outside a quoted string. In
                                     ' "f(a, b), 3" the first comma (net 1) is skipped and the second
                                     ' (net 0) splits.
-                                    If numParenthesis2 = 0 And numParenthesis = 0 And Addit / 2 = Int(Addit / 2) Then
+                                    If numBrackets = 0 And numParenthesis = 0 And QuotesBefore / 2 = Int(QuotesBefore / 2) Then
 
-                                        ' FileHeader becomes 1 only when a comma splits the
-                                        ' right-hand side. A plain "x = 5" keeps FileHeader 0 and is
+                                        ' MultipleAssignment becomes 1 only when a comma splits the
+                                        ' right-hand side. A plain "x = 5" keeps it 0 and is
                                         ' copied token by token.
-                                        If FileHeader = 0 Then
+                                        If MultipleAssignment = 0 Then
                                             strVB = ""
                                         End If
-                                        FileHeader = 1
+                                        MultipleAssignment = 1
 
                                         str2b = Mid(str2e, 1, pos1 - 1)
                                         str2e = Trim(Mid(str2e, pos1 + 1, str2e.Length - pos1))
@@ -1018,13 +1018,13 @@ Module Module1
                                     End If
 
                                     ' A multiple assignment completes each name's declaration here.
-                                    If AddVBVar And FileHeader = 1 Then
+                                    If AddVBVar And MultipleAssignment = 1 Then
                                         ClassMembers = ClassMembers + VarType + vbNewLine
                                         AddVBVar = False
                                     End If
 
 
-                                    If FileHeader = 1 Then
+                                    If MultipleAssignment = 1 Then
                                         strVB = strVB + str2a + " = " + str2b + vbNewLine
                                     End If
 
@@ -1038,15 +1038,15 @@ Module Module1
                     Next
 
                 ElseIf CurChar = "'" Then
-                    ' A single quote becomes a double quote and marks the value as a String. num34
+                    ' A single quote becomes a double quote and marks the value as a String. numQuotes
                     ' counts the quotes seen on the line.
                     Mid(str3, str3.Length, 1) = """"
                     VarType = "String"
-                    num34 = num34 + 1
+                    numQuotes = numQuotes + 1
                 End If
 
                 ' A rewritten multiple assignment ends the scan of this line.
-                If FileHeader = 1 Then
+                If MultipleAssignment = 1 Then
                     count = str1.Length
                     str3 = ""
                 End If
@@ -1054,9 +1054,9 @@ Module Module1
             Next
 
 
-            If ForegroundColor And MultilineComment Then
+            If InTripleQuotes And MultilineComment Then
                 strVB = "'" + strVB
-                If Right(str3, 3) = """""""" Then ForegroundColor = Not (ForegroundColor)
+                If Right(str3, 3) = """""""" Then InTripleQuotes = Not InTripleQuotes
 
             End If
 
@@ -1066,7 +1066,7 @@ Module Module1
                 ' The Python colon is dropped. if and elif lines get " Then".
                 If Mid(strVB, strVB.Length, 1) = ":" Then
                     strVB = Mid(strVB, 1, strVB.Length - 1)
-                    If AddFor Then strVB = strVB + " Then"
+                    If AddThen Then strVB = strVB + " Then"
                 End If
             End If
 
@@ -1106,8 +1106,8 @@ Module Module1
 
             ' The first line of top-level code before any def or class opens "Public Sub Start()".
             ' Comment lines do not open it.
-            If AddClass = False And AddSub = False And strVB <> "" And Mid(Trim(strVB), 1, 1) <> "'" And Mid(Trim(strVB), 1, 1) <> """" And Mid(Trim(strVB), 1, 1) <> "#" Then
-                AddClass = True
+            If StartOpen = False And AddSub = False And strVB <> "" And Mid(Trim(strVB), 1, 1) <> "'" And Mid(Trim(strVB), 1, 1) <> """" And Mid(Trim(strVB), 1, 1) <> "#" Then
+                StartOpen = True
                 strVB = "Public Sub Start()" + vbNewLine + strVB
             End If
 
@@ -1149,7 +1149,7 @@ Module Module1
         End If
 
         ' A def still open at the end of the file that holds a return becomes a Function too.
-        If AddedSub Then Lines(ClassNum) = Replace(Lines(ClassNum), " Sub ", " Function ", 1, 1)
+        If AddedSub Then Lines(DefLine) = Replace(Lines(DefLine), " Sub ", " Function ", 1, 1)
 
         str1 = ""
         For count = 0 To (Lines.Length - 1)
