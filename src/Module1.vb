@@ -1221,15 +1221,15 @@ Module Module1
     ''' <summary>
     ''' Emits randint(a, b) as "Int(Rnd() * (b - a + 1)) + a", with the span computed at translation
     ''' time. For example, randint(1, 6) gives "Int(Rnd() * 6) + 1". Both arguments must be integer
-    ''' literals for CInt. pos11 is advanced past the closing parenthesis.
+    ''' literals for CInt. ParenPos is moved to the closing parenthesis.
     ''' </summary>
-    Private Sub RandInt(ByRef pos11 As Integer)
+    Private Sub RandInt(ByRef ParenPos As Integer)
         ' Clearing str3 drops any prefix such as a module name written before randint(.
         str3 = ""
         Dim OuterParenthesis As Integer = numParenthesis
         numParenthesis = 1
         numParams = -1
-        For count2 = (pos11 + 1) To str1.Length
+        For count2 = (ParenPos + 1) To str1.Length
             str2a = Mid(str1, count2, 1)
             str3 = str3 + str2a
 
@@ -1245,7 +1245,7 @@ Module Module1
                 numParenthesis = numParenthesis - 1
             End If
             If numParenthesis = 0 Then
-                pos11 = count2
+                ParenPos = count2
                 numParams = numParams + 1
                 params(numParams) = Trim(Mid(str3, 1, str3.Length - 1))
                 str3 = ""
